@@ -14,6 +14,27 @@ Public Structure LocationInfo
     Public Email As String
 End Structure
 
+''' <summary>
+''' One vehicle entry per trim of a quick VIN reply.
+''' </summary>
+Public Structure VehicleInfo
+    Public Year As String
+    Public Make As String
+    Public Model As String
+    Public Submodel As String
+    Public Body As String
+    Public Engine As String
+    Public Transmission As String
+    Public AC As String
+    Public AAIAID As String
+    Public VIN As String
+    Public AcesIdUS As String
+    Public AcesIdCan As String
+    Public ACESID As String
+    Public NonoemType As String
+    Public AcesLiters As String
+End Structure
+
 Public Structure PartnerInfo
     Public ManagmentSystem As String
 End Structure
