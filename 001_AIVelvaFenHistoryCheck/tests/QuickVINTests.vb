@@ -1,6 +1,11 @@
 Imports Xunit
 
 Public Class QuickVINTests
+    ''' <summary>
+    ''' The stand-in server, started once on a free loopback port with its own data file.
+    ''' </summary>
+    Private Shared ReadOnly BaseUrl As String = StubServer.Start("--urls", "http://127.0.0.1:0").Urls.First()
+
     Private Shared Function Decoded(ByVal reply As XElement) As ResponseCFQuickVIN
         Dim response As New ResponseCFQuickVIN(200, reply.ToString)
         response.Decode()
@@ -50,5 +55,24 @@ Public Class QuickVINTests
 
         Assert.Equal({"LX1", "EX3"}, response.Vehicles.Select(Function(v) v.Submodel & v.AAIAID))
         Assert.Empty(response.ErrorList)
+    End Sub
+
+    <Fact>
+    Public Sub PostOfAKnownVINGivesItsTrims()
+        Dim response = New VelvaFenHistoryCheck(Of ResponseCFQuickVIN)("LOC1", "PD1").Post(New RequestCFQuickVIN(BaseUrl & "/quickvin", "2HGFC2F59JH000001"))
+        response.Decode()
+
+        Assert.Empty(response.ErrorList)
+        Assert.Equal({"2018 Honda Civic LX 2.0L L4 CVT 40001 148411", "2018 Honda Civic EX 1.5L Turbo L4 CVT 40002 148411"},
+                     response.Vehicles.Select(Function(v) String.Join(" ", v.Year, v.Make, v.Model, v.Submodel, v.Engine, v.Transmission, v.AAIAID, v.ACESID)))
+    End Sub
+
+    <Fact>
+    Public Sub PostOfAnUnknownVINGivesItsError()
+        Dim response = New VelvaFenHistoryCheck(Of ResponseCFQuickVIN)("LOC1", "PD1").Post(New RequestCFQuickVIN(BaseUrl & "/quickvin", "UNKNOWN"))
+        response.Decode()
+
+        Assert.Equal({"2 - VIN UNKNOWN not found"}, response.ErrorList)
+        Assert.Empty(response.Vehicles)
     End Sub
 End Class
