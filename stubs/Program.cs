@@ -48,7 +48,7 @@ public static class StubServer
             if (string.IsNullOrEmpty((string)request["locationId"]) || string.IsNullOrEmpty((string)request["productDataId"]))
                 return Results.BadRequest();
             string vin = (string)request["vin"] ?? "";
-            var reply = new JsonObject { ["velvafenRequest"] = request.DeepClone() };
+            var reply = new JsonObject { ["velvafenRequest"] = request };
             if (vehicles[vin]?["serviceHistory"]?.DeepClone() is JsonObject history)
             {
                 history["vin"] = vin;
