@@ -17,13 +17,15 @@ namespace GarvoTo
         private string url;
         private string providerId;
         private string locationId;
+        // One client for every request, so its pooled connections are reused instead of piling up.
+        private static readonly HttpClient client = new HttpClient { DefaultRequestHeaders = { { "Accept", "application/json" } } };
 
         /// <summary>
         /// Call before any request; Post throws until URL, provider and location are all non-empty.
         /// </summary>
         public void Setup(string URL, string providerId, string locationId) {
             this.url = URL;
-            if (!this.url.Last().Equals('/')) {
+            if (!string.IsNullOrEmpty(this.url) && !this.url.Last().Equals('/')) {
                 this.url += "/";
             }
             this.providerId = providerId;
@@ -32,7 +34,7 @@ namespace GarvoTo
 
         public StateResponse GetState(string Email, string VIN)
         {
-            var response = Post(new EmailVINRequest
+            using var response = Post(new EmailVINRequest
             {
                 email = Email,
                 vin = VIN
@@ -44,13 +46,13 @@ namespace GarvoTo
         {
             // The pitch needs no email or VIN; only the provider and location ids filled in by
             // Post are sent.
-            var response = Post<Request>(new EmailVINRequest(), PITCH_URL);
+            using var response = Post<Request>(new EmailVINRequest(), PITCH_URL);
             return response.Content.ReadAsAsync<PitchResponse>().Result;
         }
 
         public SignupResponse Signup(string Email, string VIN)
         {
-            var response = Post(new EmailVINRequest
+            using var response = Post(new EmailVINRequest
             {
                 email = Email,
                 vin = VIN
@@ -66,8 +68,6 @@ namespace GarvoTo
             {
                 throw new Exception("Missing values. Please run setup method.");
             }
-            HttpClient client = new HttpClient();
-            client.DefaultRequestHeaders.Add("Accept", "application/json");
             // Overwrites whatever ids the caller set, so every request carries the configured
             // provider and location.
             request.locationId = locationId;

@@ -11,13 +11,15 @@ namespace VelvafenServiceHistoryCheck
         string url;
         string productDataId;
         string locationId;
+        // One client for every call, so its pooled connection is reused instead of piling up.
+        static readonly HttpClient client = new HttpClient();
 
         public void Setup(string URL, string productDataId, string locationId)
         {
             url = URL;
-            // Throws on an empty or null URL, since Last needs at least one character; a trailing
-            // slash is appended only when missing.
-            if (!url.Last().Equals('/')) url += "/";
+            // A trailing slash is appended only when missing; an empty or null URL is left for Post
+            // to report.
+            if (!string.IsNullOrEmpty(url) && !url.Last().Equals('/')) url += "/";
             
             this.productDataId = productDataId;
             this.locationId = locationId;
@@ -25,7 +27,7 @@ namespace VelvafenServiceHistoryCheck
         public VelvafenResponse GetHistory(string VIN)
         {
             
-           var message = Post(new VelvafenRequest { vin = VIN });
+           using var message = Post(new VelvafenRequest { vin = VIN });
 
             // If the body cannot be parsed as a VelvafenResponse, the raw body text becomes the
             // exception message.
@@ -47,8 +49,6 @@ namespace VelvafenServiceHistoryCheck
             // Post refuses to run until Setup has supplied all three values.
             if (string.IsNullOrEmpty(url) || string.IsNullOrEmpty(locationId) || string.IsNullOrEmpty(productDataId))
                 throw new Exception("Missing values. Please run setup method.");
-
-            HttpClient client = new HttpClient();
 
             // Setup values always overwrite whatever the caller put on the request.
             request.locationId = locationId;
