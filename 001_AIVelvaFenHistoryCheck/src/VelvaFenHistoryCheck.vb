@@ -10,10 +10,10 @@ Public Class VelvaFenHistoryCheck(Of T As {GenericResponse, New})
     Public Function Post(ByVal Request As RequestCFBase) As T
         Request.LocationID = _locationID
         Request.ProductDataID = _productDataID
-        Dim l As IResponse = _postClient.Post(Request)
+        Dim reply As IResponse = _postClient.Post(Request)
         Dim toReturn As New T
-        toReturn.Response = l.Response
-        toReturn.ResponseCode = l.ResponseCode
+        toReturn.Response = reply.Response
+        toReturn.ResponseCode = reply.ResponseCode
         Return toReturn
     End Function
 
